@@ -132,7 +132,7 @@ Public Class Form1
             spFileStream.Close()
             ' The stream is closed and released before ffmpeg runs, so the WAV is no longer held
             ' open.
-            Marshal.ReleaseComObject(spFileStream)
+            If Marshal.IsComObject(spFileStream) Then Marshal.ReleaseComObject(spFileStream)
             spFileStream = Nothing
 
             Dim ffmpegPath As String = "ffmpeg"
@@ -173,7 +173,7 @@ Public Class Form1
         MyBase.OnFormClosing(e)
 
         If spVoice IsNot Nothing Then
-            Marshal.ReleaseComObject(spVoice)
+            If Marshal.IsComObject(spVoice) Then Marshal.ReleaseComObject(spVoice)
             spVoice = Nothing
         End If
     End Sub
@@ -301,7 +301,7 @@ Public Class Form1
             spVoice.Speak(xmlStr, SpeechVoiceSpeakFlags.SVSFIsXML)
 
             spFileStream.Close()
-            Marshal.ReleaseComObject(spFileStream)
+            If Marshal.IsComObject(spFileStream) Then Marshal.ReleaseComObject(spFileStream)
             spFileStream = Nothing
 
             Dim ffmpegPath As String = "ffmpeg"
