@@ -376,7 +376,7 @@ Public Class Form1
         Dim fileCount As Integer = 1
         ' CRLF is listed first so it counts as one break rather than producing an extra empty
         ' line. A blank line shows up as an empty string.
-        Dim lines As String() = allTextContent.Split({Environment.NewLine, vbCr, vbLf}, StringSplitOptions.None)
+        Dim lines As String() = allTextContent.Split({vbCrLf, vbCr, vbLf}, StringSplitOptions.None)
         Dim currentFileContent As New System.Text.StringBuilder
 
         ' Only 0001.mp3 is checked. Yes overwrites from 0001. No continues after the highest
