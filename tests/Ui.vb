@@ -53,6 +53,7 @@ Module Ui
             said.Add(OnUi(Function() answer(dialog)))
             WaitFor(Function() OnUi(Function() Not dialog.Visible))
         Next
+        ' Returns once the click itself has been handled on the window's thread.
         OnUi(Sub() Application.DoEvents())
         Return said
     End Function
