@@ -9,12 +9,14 @@ Imports NAudio.Wave
 Public Class Form1
 
     Dim spVoice As SpeechLib.SpVoice
+    Dim batchVoice As SpeechLib.SpVoice
     Dim waveOut As NAudio.Wave.WaveOutEvent
     Dim waveProvider As NAudio.Wave.WaveFileReader
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         spVoice = New SpVoice()
+        batchVoice = New SpVoice()
 
         ' The range -10 to 10 matches the range SAPI accepts for Rate.
         TrackBarRate.Minimum = -10
@@ -148,9 +150,13 @@ Public Class Form1
             }
 
             Using proc As Process = Process.Start(psi)
+                ' The redirected output is read as it comes, so ffmpeg never blocks on a full pipe.
                 ' Waiting for ffmpeg to exit ensures the conversion is finished before the WAV is
                 ' deleted.
+                proc.BeginOutputReadLine()
+                proc.BeginErrorReadLine()
                 proc.WaitForExit()
+                If proc.ExitCode <> 0 Then Throw New Exception($"ffmpeg の変換に失敗しました（終了コード {proc.ExitCode}）")
             End Using
 
             If File.Exists(wavPath) Then
@@ -175,6 +181,10 @@ Public Class Form1
         If spVoice IsNot Nothing Then
             If Marshal.IsComObject(spVoice) Then Marshal.ReleaseComObject(spVoice)
             spVoice = Nothing
+        End If
+        If batchVoice IsNot Nothing Then
+            If Marshal.IsComObject(batchVoice) Then Marshal.ReleaseComObject(batchVoice)
+            batchVoice = Nothing
         End If
     End Sub
 
@@ -270,15 +280,15 @@ Public Class Form1
 
     ''' <summary>
     ''' This writes baseFileName.wav, converts it to baseFileName.mp3 and deletes the WAV. An error
-    ''' is shown for that file only, and the batch goes on to the next clip.
+    ''' is shown for that file only, and the batch goes on to the next clip. It speaks with its own voice,
+    ''' so reading, stopping or saving in the window meanwhile leaves the clip alone.
     ''' </summary>
-    Private Sub SaveVoiceToFile(text As String, baseFileName As String)
+    Private Sub SaveVoiceToFile(text As String, baseFileName As String, pitchValue As Integer, rate As Integer)
         Dim outputMp3 As String = $"{baseFileName}.mp3"
         Dim outputWav As String = $"{baseFileName}.wav"
 
         Try
 
-            Dim pitchValue As Integer = TrackBarPitch.Value
             Dim sign As String = If(pitchValue > 0, "+", "")
             Dim xmlStr As String
 
@@ -288,17 +298,17 @@ Public Class Form1
                 xmlStr = $"<speak version=""1.0"" xmlns=""http://www.w3.org/2001/10/synthesis"" xml:lang=""ja-JP""><prosody pitch=""{sign}{pitchValue}%"" >{System.Security.SecurityElement.Escape(text)}</prosody></speak>"
             End If
 
-            spVoice.Rate = TrackBarRate.Value
+            batchVoice.Rate = rate
 
             Dim spFileStream As SpFileStream = New SpFileStream()
             spFileStream.Open(outputWav, SpeechStreamFileMode.SSFMCreateForWrite, False)
-            spVoice.AudioOutputStream = spFileStream
+            batchVoice.AudioOutputStream = spFileStream
 
             ' This replaces the string built above, so every clip gets the SSML wrapper and a 100
             ' ms leading break. With pitch 0 the prosody reads pitch="0%".
             xmlStr = $"<speak version=""1.0"" xmlns=""http://www.w3.org/2001/10/synthesis"" xml:lang=""ja-JP""><break time=""100ms""/><prosody pitch=""{sign}{pitchValue}%"" >{System.Security.SecurityElement.Escape(text)}</prosody></speak>"
 
-            spVoice.Speak(xmlStr, SpeechVoiceSpeakFlags.SVSFIsXML)
+            batchVoice.Speak(xmlStr, SpeechVoiceSpeakFlags.SVSFIsXML)
 
             spFileStream.Close()
             If Marshal.IsComObject(spFileStream) Then Marshal.ReleaseComObject(spFileStream)
@@ -315,7 +325,10 @@ Public Class Form1
             }
 
             Using proc As Process = Process.Start(psi)
+                proc.BeginOutputReadLine()
+                proc.BeginErrorReadLine()
                 proc.WaitForExit()
+                If proc.ExitCode <> 0 Then Throw New Exception($"ffmpeg の変換に失敗しました（終了コード {proc.ExitCode}）")
             End Using
 
             If File.Exists(outputWav) Then
@@ -325,16 +338,16 @@ Public Class Form1
         Catch ex As Exception
             MessageBox.Show($"保存エラー: {ex.Message} （ファイル: {baseFileName}）")
         Finally
-            ' The output stream is reset even after a failure, so the next clip or live read does
-            ' not write to a closed stream.
-            If spVoice IsNot Nothing Then
-                spVoice.AudioOutputStream = Nothing
+            ' The output stream is reset even after a failure, so the next clip does not write to a
+            ' closed stream.
+            If batchVoice IsNot Nothing Then
+                batchVoice.AudioOutputStream = Nothing
             End If
         End Try
     End Sub
 
     Private Async Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
-        ' The button stays disabled for the whole run, so two batches never share spVoice at once.
+        ' The button stays disabled for the whole run, so two batches never share batchVoice at once.
         Button4.Enabled = False
         LabelStatus.Text = "処理を開始します..."
 
@@ -359,10 +372,10 @@ Public Class Form1
             ' An .ikr file is treated as RTF and loaded through a RichTextBox to get its plain
             ' text.
             If selectedFile.EndsWith(".ikr", StringComparison.OrdinalIgnoreCase) Then
-                Dim rtb As New RichTextBox()
-                rtb.LoadFile(selectedFile, RichTextBoxStreamType.RichText)
-                allTextContent = rtb.Text
-                rtb.Dispose()
+                Using rtb As New RichTextBox()
+                    rtb.LoadFile(selectedFile, RichTextBoxStreamType.RichText)
+                    allTextContent = rtb.Text
+                End Using
             Else
                 allTextContent = File.ReadAllText(selectedFile)
             End If
@@ -402,6 +415,11 @@ Public Class Form1
             End If
         End If
 
+        ' The sliders are read once, on the window's thread, so every clip of the batch is spoken
+        ' with the settings it began with.
+        Dim pitchValue As Integer = TrackBarPitch.Value
+        Dim rateValue As Integer = TrackBarRate.Value
+
         ' A paragraph is a run of non-blank lines. Whitespace-only lines end it, and repeated
         ' blank lines create no empty clips.
         For Each line In lines
@@ -418,7 +436,7 @@ Public Class Form1
                 LabelStatus.Text = $"ファイル{capturedNumber}.mp3を保存中..."
                 ' Each clip finishes before the next starts, so files are numbered in text order,
                 ' while the UI thread stays free.
-                Await Task.Run(Sub() SaveVoiceToFile(capturedText, outputBaseName))
+                Await Task.Run(Sub() SaveVoiceToFile(capturedText, outputBaseName, pitchValue, rateValue))
 
                 fileCount += 1
                 currentFileContent.Clear()
@@ -433,7 +451,7 @@ Public Class Form1
             Dim capturedText As String = currentFileContent.ToString.Trim()
 
             LabelStatus.Text = $"ファイル{capturedNumber}.mp3を保存中..."
-            Await Task.Run(Sub() SaveVoiceToFile(capturedText, outputBaseName))
+            Await Task.Run(Sub() SaveVoiceToFile(capturedText, outputBaseName, pitchValue, rateValue))
 
         End If
 

@@ -53,4 +53,23 @@ Public Class BatchTests
         Assert.Equal("old", File.ReadAllText(Path.Combine(folder, "0002.mp3")))
     End Sub
 
+    <Fact>
+    Public Sub ABatchKeepsItsSettingsAndVoiceWhileTheWindowIsUsed()
+        Dim txt As String = Path.Combine(folder, "same.txt")
+        File.WriteAllText(txt, String.Join(vbCrLf & vbCrLf, Enumerable.Repeat("あいうえお、かきくけこ。", 3)))
+        OnUi(Sub() Find(Of TextBox)("TextBox1").Text = String.Concat(Enumerable.Repeat("あいうえお、かきくけこ。", 20)))
+        Press("Button4", Choose(txt))
+        WaitFor(Function() File.Exists(Path.Combine(folder, "0001.wav")) OrElse File.Exists(Path.Combine(folder, "0001.mp3")))
+        Press("ButtonRead")
+        OnUi(Sub() Find(Of TrackBar)("TrackBarRate").Value = 10)
+        WaitFor(Function() OnUi(Function() Find(Of Button)("Button4").Enabled), 120)
+        Dim stillReading As Boolean = Speaking()
+        Press("Button3")
+        OnUi(Sub() Find(Of TrackBar)("TrackBarRate").Value = 0)
+
+        ' The read plays on the sound device, and every clip is spoken at the rate the batch began with.
+        Assert.True(stillReading)
+        Assert.Single(Clips().Select(Function(clip) New FileInfo(Path.Combine(folder, clip)).Length).Distinct())
+    End Sub
+
 End Class

@@ -28,6 +28,11 @@ Module Ui
         Loop
     End Sub
 
+    ' True while the voice stand-in's espeak-ng is running.
+    Public Function Speaking() As Boolean
+        Return Process.GetProcessesByName("espeak-ng").Length > 0
+    End Function
+
     Public Function OnUi(Of T)(f As Func(Of T)) As T
         Return DirectCast(Main.Invoke(f), T)
     End Function

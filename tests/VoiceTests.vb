@@ -4,10 +4,6 @@ Public Class VoiceTests
 
     Private ReadOnly folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
 
-    Private Shared Function Speaking() As Boolean
-        Return Process.GetProcessesByName("espeak-ng").Length > 0
-    End Function
-
     <Fact>
     Public Sub ReadSpeaksInTheBackgroundAndStopEndsIt()
         OnUi(Sub() Find(Of TextBox)("TextBox1").Text = String.Concat(Enumerable.Repeat("あいうえお、かきくけこ。", 20)))
