@@ -280,8 +280,8 @@ Public Class Form1
 
     ''' <summary>
     ''' This writes baseFileName.wav, converts it to baseFileName.mp3 and deletes the WAV. An error
-    ''' is shown for that file only, and the batch goes on to the next clip. It speaks with its own voice,
-    ''' so reading, stopping or saving in the window meanwhile leaves the clip alone.
+    ''' is shown for that file only, and the batch goes on to the next clip. It speaks with its own
+    ''' voice, so reading, stopping or saving in the window meanwhile leaves the clip alone.
     ''' </summary>
     Private Sub SaveVoiceToFile(text As String, baseFileName As String, pitchValue As Integer, rate As Integer)
         Dim outputMp3 As String = $"{baseFileName}.mp3"
