@@ -2,7 +2,6 @@ Imports System
 Imports System.Runtime.InteropServices
 Imports System.Diagnostics
 Imports SpeechLib
-Imports System.Security.SecurityElement
 Imports System.IO
 Imports NAudio.Wave
 
