@@ -282,7 +282,7 @@ Public Class Form1
     ''' is shown for that file only, and the batch goes on to the next clip. It speaks with its own
     ''' voice, so reading, stopping or saving in the window meanwhile leaves the clip alone.
     ''' </summary>
-    Private Sub SaveVoiceToFile(text As String, baseFileName As String, pitchValue As Integer, rate As Integer)
+    Private Sub SaveVoiceToFile(text As String, baseFileName As String, pitchValue As Integer, rateValue As Integer)
         Dim outputMp3 As String = $"{baseFileName}.mp3"
         Dim outputWav As String = $"{baseFileName}.wav"
 
@@ -297,7 +297,7 @@ Public Class Form1
                 xmlStr = $"<speak version=""1.0"" xmlns=""http://www.w3.org/2001/10/synthesis"" xml:lang=""ja-JP""><prosody pitch=""{sign}{pitchValue}%"" >{System.Security.SecurityElement.Escape(text)}</prosody></speak>"
             End If
 
-            batchVoice.Rate = rate
+            batchVoice.Rate = rateValue
 
             Dim spFileStream As SpFileStream = New SpFileStream()
             spFileStream.Open(outputWav, SpeechStreamFileMode.SSFMCreateForWrite, False)
