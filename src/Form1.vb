@@ -3,7 +3,6 @@ Imports System.Runtime.InteropServices
 Imports System.Diagnostics
 Imports SpeechLib
 Imports System.IO
-Imports NAudio.Wave
 
 Public Class Form1
 
